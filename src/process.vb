@@ -99,6 +99,18 @@ Public Class process
     Private m_updateLogDelegate As updateLogDelegateType
     Private m_flashIconDelegate As flashIcon
 
+    Public Sub New(ByVal MyForm As Form1)
+        m_MyForm = MyForm
+        m_ClearDisplayDelegate = AddressOf MyForm.ClearDisplay
+        m_ShowTheFormDelegate = AddressOf MyForm.ShowTheForm
+        m_DisplayUpdateDelegate = AddressOf MyForm.UpdateDisplay
+        m_FullPathUpdateDelegate = AddressOf MyForm.UpdateFullPath
+        m_DisplayCapturedImageDelegate = AddressOf MyForm.DisplayCapturedImage
+        m_processingCompleteDelegate = AddressOf MyForm.processingComplete
+        m_updateLogDelegate = AddressOf MyForm.UpdateLog
+        m_flashIconDelegate = AddressOf MyForm.flashIcon
+    End Sub
+
     ' manual filename
     Private _sManualFilename As String
     Public Property sManualFilename() As String
@@ -731,8 +743,9 @@ Public Class process
 
     Private Function JustFilename(ByVal sThisFullPath As String) As String
         Dim aryTemp As String()
-        ' Returns the text after the last backslash, or the whole string when there is none.
-        aryTemp = sThisFullPath.Split(CType("\", Char))
+        ' Returns the text after the last backslash or directory separator, or the whole string
+        ' when there is none.
+        aryTemp = sThisFullPath.Split(CType("\", Char), Path.DirectorySeparatorChar)
         JustFilename = aryTemp(UBound(aryTemp))
     End Function
 
