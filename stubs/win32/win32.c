@@ -460,6 +460,15 @@ static void post_hotkey(HotKey *k)
 	XFlush(dpy);
 }
 
+static void drop_hotkey(int i)
+{
+	int j;
+	for (j = 0; j < 4; j++)
+		XUngrabKey(dpy, keys[i].code, keys[i].mods | ignored[j], DefaultRootWindow(dpy));
+	keys[i] = keys[--key_count];
+}
+
+/* Posts WM_HOTKEY for each press; as on Windows, a window's hotkeys go when the window does. */
 static void *listen_keys(void *unused)
 {
 	XEvent e;
@@ -470,9 +479,11 @@ static void *listen_keys(void *unused)
 		pthread_mutex_lock(&lock);
 		while (XPending(dpy)) {
 			XNextEvent(dpy, &e);
-			for (i = 0; e.type == KeyPress && i < key_count; i++)
-				if (keys[i].code == e.xkey.keycode && keys[i].mods == (e.xkey.state & ~(LockMask | Mod2Mask)))
+			for (i = key_count - 1; i >= 0; i--)
+				if (e.type == KeyPress && keys[i].code == e.xkey.keycode && keys[i].mods == (e.xkey.state & ~(LockMask | Mod2Mask)))
 					post_hotkey(&keys[i]);
+				else if (e.type == DestroyNotify && keys[i].window == e.xdestroywindow.window)
+					drop_hotkey(i);
 		}
 		pthread_mutex_unlock(&lock);
 	}
@@ -491,6 +502,7 @@ int RegisterHotKey(void *hwnd, int id, int modifiers, int vk)
 	for (i = 0; i < key_count; i++)
 		if (keys[i].code == code && keys[i].mods == mods)
 			return leave(keys[i].window == (Window)hwnd && keys[i].id == id);
+	XSelectInput(dpy, (Window)hwnd, StructureNotifyMask);
 	for (i = 0; i < 4; i++)
 		XGrabKey(dpy, code, mods | ignored[i], DefaultRootWindow(dpy), True, GrabModeAsync, GrabModeAsync);
 	XSync(dpy, False);
@@ -506,13 +518,11 @@ int RegisterHotKey(void *hwnd, int id, int modifiers, int vk)
 
 int UnregisterHotKey(void *hwnd, int id)
 {
-	int i, j, found = 0;
+	int i, found = 0;
 	if (enter())
 		for (i = 0; i < key_count && !found; i++)
 			if (keys[i].window == (Window)hwnd && keys[i].id == id) {
-				for (j = 0; j < 4; j++)
-					XUngrabKey(dpy, keys[i].code, keys[i].mods | ignored[j], DefaultRootWindow(dpy));
-				keys[i] = keys[--key_count];
+				drop_hotkey(i);
 				found = 1;
 			}
 	return leave(found);
