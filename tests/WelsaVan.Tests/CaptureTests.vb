@@ -121,7 +121,7 @@ Public Class CaptureTests
             host.Do(Sub(f)
                         f.TabControl1.SelectedTab = f.tabSettings
                         f.rb2.PerformClick()
-                        f.txtProxyServer.Text = "localhost"
+                        f.txtProxyServer.Text = "127.0.0.1"
                         f.txtProxyPort.Text = "8643"
                         f.btnSaveProxySettings.PerformClick()
                     End Sub)
