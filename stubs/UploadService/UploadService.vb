@@ -46,13 +46,13 @@ Module UploadService
         End If
 
         Dim user As String = upload.SelectSingleNode("s:user", names).InnerText
-        Dim fileName As String = upload.SelectSingleNode("s:fileName", names).InnerText
+        Dim target As String = Path.Combine(folder, user, upload.SelectSingleNode("s:fileName", names).InnerText)
         Dim result As Boolean = True
         Dim sError As String = ""
         Try
             Directory.CreateDirectory(Path.Combine(folder, user))
-            File.WriteAllBytes(Path.Combine(folder, user, fileName), Convert.FromBase64String(upload.SelectSingleNode("s:fileContent", names).InnerText))
-            Console.WriteLine("UploadService: wrote " & Path.Combine(folder, user, fileName))
+            File.WriteAllBytes(target, Convert.FromBase64String(upload.SelectSingleNode("s:fileContent", names).InnerText))
+            Console.WriteLine("UploadService: wrote " & target)
         Catch ex As Exception
             result = False
             sError = ex.Message
