@@ -498,11 +498,12 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Releases the hotkey and atom while the window handle still exists, then closes the log if
-    ''' debug mode left it open.
+    ''' Releases the hotkey and atom while the window handle still exists, takes the icon out of
+    ''' the tray, then closes the log if debug mode left it open.
     ''' </summary>
     Private Sub Form1_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         UnregisterGlobalHotKey()
+        NotifyIcon1.Dispose()
 
 
         If IsNothing(swLogFile) = False Then

@@ -102,8 +102,12 @@ Public Class FormTests
             ' While the program runs, Ctrl+Shift+F9 is its own.
             Dim desktop As IntPtr = GetDesktopWindow()
             Assert.Equal(0, RegisterHotKey(desktop, 1, 6, Keys.F9))
+            Dim trayIconDisposed As Boolean
+            host.Do(Sub(f) AddHandler f.NotifyIcon1.Disposed, Sub() trayIconDisposed = True)
             host.Do(Sub(f) f.mnuQuit.PerformClick())
             host.WaitClosed()
+            ' The tray icon leaves the tray while the X connection still exists.
+            Assert.True(trayIconDisposed)
             Assert.True(Threading.SpinWait.SpinUntil(Function() RegisterHotKey(desktop, 1, 6, Keys.F9) <> 0, 5000))
             UnregisterHotKey(desktop, 1)
             ' The log is written on closing only.
