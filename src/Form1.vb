@@ -175,6 +175,7 @@ Public Class Form1
     ''' and register Ctrl+Shift+F9 again.
     ''' </summary>
     Protected Overrides Sub OnResize(ByVal e As EventArgs)
+        MyBase.OnResize(e)
         If Me.Visible = True Then
             ' when visible, allow Sys tray
             Me.ShowInTaskbar = False
@@ -327,10 +328,12 @@ Public Class Form1
 #Region "Hotkey functions"
     ''' <summary>
     ''' The atom name is the thread ID in eight hex digits plus the form name, e.g. thread 1234
-    ''' gives "000004D2Form1". Any failure is swallowed: the hotkey ends unregistered, hotkeyID is 0
+    ''' gives "000004D2Form1". A hotkey registered before is released first, since registering the
+    ''' same keys again fails. Any failure is swallowed: the hotkey ends unregistered, hotkeyID is 0
     ''' and the caller gets no signal.
     ''' </summary>
     Public Sub RegisterGlobalHotKey(ByVal hotkey As Keys, ByVal modifiers As Int32)
+        UnregisterGlobalHotKey()
         Try
             ' Here the atom name is generated. An atom table is
             ' a system-defined lookup table for resource names

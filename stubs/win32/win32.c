@@ -499,9 +499,10 @@ int RegisterHotKey(void *hwnd, int id, int modifiers, int vk)
 	int i, ok;
 	if (!enter() || sym == NoSymbol || !(code = XKeysymToKeycode(dpy, sym)) || key_count == 64)
 		return leave(0);
+	/* As on Windows, keys that are already registered fail, even by the same window and id. */
 	for (i = 0; i < key_count; i++)
 		if (keys[i].code == code && keys[i].mods == mods)
-			return leave(keys[i].window == (Window)hwnd && keys[i].id == id);
+			return leave(0);
 	XSelectInput(dpy, (Window)hwnd, StructureNotifyMask);
 	for (i = 0; i < 4; i++)
 		XGrabKey(dpy, code, mods | ignored[i], DefaultRootWindow(dpy), True, GrabModeAsync, GrabModeAsync);
