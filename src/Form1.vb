@@ -52,7 +52,7 @@ Public Class Form1
     'Proxy Server settings
     Public iProxyServerMode As Int16 = 0
     Public sProxyServer As String
-    Public iProxyPort As Int16 = 80
+    Public iProxyPort As Int32 = 80
     Public sProxyUser As String
     Public sProxyPass As String
 
@@ -558,7 +558,7 @@ Public Class Form1
 
     ''' <summary>
     ''' Writes the single settings row and overwrites bzbconfig.xml. A non-numeric port keeps the
-    ''' previous iProxyPort. A numeric one outside the Int16 range throws OverflowException.
+    ''' previous iProxyPort. A numeric one outside the Int32 range throws OverflowException.
     ''' </summary>
     Private Sub btnSaveProxySettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSaveProxySettings.Click
         'if the config file not loaded, do so

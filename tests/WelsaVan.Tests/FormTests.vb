@@ -51,7 +51,7 @@ Public Class FormTests
             Assert.True(host.Do(Function(f) f.txtProxyServer.Enabled AndAlso f.txtProxyPort.Enabled AndAlso f.txtProxyUserName.Enabled AndAlso f.txtProxyPassword.Enabled))
             host.Do(Sub(f)
                         f.txtProxyServer.Text = "proxy.example"
-                        f.txtProxyPort.Text = "3128"
+                        f.txtProxyPort.Text = "40000"
                         f.txtProxyUserName.Text = "alice"
                         f.txtProxyPassword.Text = "s3cret-pass"
                         f.btnSaveProxySettings.PerformClick()
@@ -66,7 +66,7 @@ Public Class FormTests
         Using restarted As New FormHost(folder)
             Assert.True(restarted.Do(Function(f) f.rb2.Checked))
             Assert.Equal(2, restarted.Do(Function(f) CInt(f.iProxyServerMode)))
-            Assert.Equal({"proxy.example", "3128", "alice", "s3cret-pass"}, restarted.Do(Function(f) {f.txtProxyServer.Text, f.txtProxyPort.Text, f.txtProxyUserName.Text, f.txtProxyPassword.Text}))
+            Assert.Equal({"proxy.example", "40000", "alice", "s3cret-pass"}, restarted.Do(Function(f) {f.txtProxyServer.Text, f.txtProxyPort.Text, f.txtProxyUserName.Text, f.txtProxyPassword.Text}))
         End Using
     End Sub
 
