@@ -2,9 +2,7 @@ Imports System.Drawing
 Imports System.Drawing.Imaging
 Public Class watermark
     ''' <summary>
-    ''' Cap on the longest side, in pixels. GetNewPictureSize overwrites it with the larger side of
-    ''' any image already within the cap, so on one instance, after a 300x200 image, a later 800x600
-    ''' image is sized to 300x225.
+    ''' Cap on the longest side, in pixels. Images already within the cap keep their size.
     ''' </summary>
     Private iMaxDimension As Int16 = 500
 
@@ -160,13 +158,6 @@ Public Class watermark
             Else
                 nPicResizeW = nPicWidth
                 nPicResizeH = nPicHeight
-
-
-                If nPicResizeW > nPicResizeH Then
-                    iMaxDimension = nPicResizeW
-                Else
-                    iMaxDimension = nPicResizeH
-                End If
             End If
         Else
             'just need to get the new size before resize -- to put text on pic

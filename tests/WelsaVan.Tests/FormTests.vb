@@ -142,17 +142,22 @@ Public Class FormTests
         End Using
     End Sub
 
-    <Theory>
-    <InlineData(1000, 400, 500, 200)>
-    <InlineData(300, 200, 300, 200)>
-    Public Sub WatermarkScalesAPictureToFiveHundredPixelsOnItsLongSide(ByVal width As Integer, ByVal height As Integer, ByVal savedWidth As Integer, ByVal savedHeight As Integer)
-        Dim picture As String = Path.Combine(FormHost.NewFolder(), "capture.jpg")
-        Using image As New Bitmap(width, height)
-            Assert.True(New watermark().ProcessImage(image, picture))
-        End Using
-        Using saved As Image = Image.FromFile(picture)
-            Assert.Equal({savedWidth, savedHeight}, {saved.Width, saved.Height})
-        End Using
+    ''' <summary>
+    ''' One watermark scales each picture on its own: a small one keeps its size and a later large
+    ''' one still gets the 500 pixel cap.
+    ''' </summary>
+    <Fact>
+    Public Sub WatermarkScalesAPictureToFiveHundredPixelsOnItsLongSide()
+        Dim marker As New watermark()
+        For Each sizes As Integer() In {({300, 200, 300, 200}), ({1000, 400, 500, 200})}
+            Dim picture As String = Path.Combine(FormHost.NewFolder(), "capture.jpg")
+            Using image As New Bitmap(sizes(0), sizes(1))
+                Assert.True(marker.ProcessImage(image, picture))
+            End Using
+            Using saved As Image = Image.FromFile(picture)
+                Assert.Equal({sizes(2), sizes(3)}, {saved.Width, saved.Height})
+            End Using
+        Next
     End Sub
 
 End Class
