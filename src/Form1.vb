@@ -97,6 +97,7 @@ Public Class Form1
     Public Sub ClearDisplay()
         'effectively a "reset" when we clear the UI
         'clear the main image
+        If Not PictureBox1.Image Is Nothing Then PictureBox1.Image.Dispose()
         PictureBox1.Image = Nothing
         llCopyToClipboard.Visible = False
         lblURLCopied.Text = ""
@@ -230,7 +231,9 @@ Public Class Form1
         PictureBox1.Top = pb.top
         PictureBox1.SizeMode = PictureBoxSizeMode.StretchImage
         ' Image.FromFile keeps the file open for as long as the Image object lives.
+        Dim imShown As Image = PictureBox1.Image
         PictureBox1.Image = Image.FromFile(sThisFile)
+        If Not imShown Is Nothing Then imShown.Dispose()
 
     End Sub
 

@@ -150,7 +150,11 @@ Public Class ScreenCapture
 	''' </summary>
 	Public Sub CaptureWindowToFile(ByVal handle As IntPtr, ByVal filename As String, ByVal format As System.Drawing.Imaging.ImageFormat)
 		Dim img As Image = CaptureWindow(handle)
-		img.Save(filename, format)
+		Try
+			img.Save(filename, format)
+		Finally
+			img.Dispose()
+		End Try
 		
 
 	End Sub
@@ -158,6 +162,10 @@ Public Class ScreenCapture
 	Public Sub CaptureScreenToFile(ByVal filename As String, ByVal format As System.Drawing.Imaging.ImageFormat)
         Dim img As Image = CaptureScreen()
 
-        img.Save(filename, format)
+        Try
+            img.Save(filename, format)
+        Finally
+            img.Dispose()
+        End Try
     End Sub
 End Class

@@ -605,12 +605,14 @@ Public Class process
                     grfScreen.ReleaseHdc(hdcScreen)
 
                     grfScreen.Flush()
+                    grfScreen.Dispose()
 
                     Dim hBitmap As IntPtr = bmp.GetHbitmap()
                     Dim ic As Image = Image.FromHbitmap(hBitmap)
                     ' GetHbitmap creates a new GDI bitmap on every call. Deleting it here keeps
                     ' the per-tile loop from leaking GDI handles.
                     DeleteObject(hBitmap)
+                    ic.Dispose()
 
                     ' iLeft and iTop are negative (-4, -3), so each tile is shifted up and left to
                     ' crop the window border out of the stitched image.
