@@ -478,17 +478,16 @@ Public Class process
             Dim bmp As Bitmap
             Dim bmpCombined As Bitmap
             Dim iSingleScreenX, iSingleScreenY, iPageHeight, iPageWidth, iClientHeight, iClientWidth, iFullScreenX, iFullScreenY, iLeft, iTop As Integer
-            Dim htmlDoc3 As IHTMLDocument2 = CType(m_browser.Document, IHTMLDocument2)
+            Dim htmlDoc As IHTMLDocument2 = CType(m_browser.Document, IHTMLDocument2)
 
-            Dim htmlDoc As IHTMLDocument2 = htmlDoc3
             ' Turns the body's scrollbars on so that later scrollTop and scrollLeft assignments
             ' can move the page.
             htmlDoc.body.setAttribute("scroll", "yes", 0)
 
-            iPageHeight = CInt(GetDocumentAttribute(htmlDoc3, "scrollHeight"))
-            iPageWidth = CInt(GetDocumentAttribute(htmlDoc3, "scrollWidth"))
-            iClientHeight = CInt(GetDocumentAttribute(htmlDoc3, "clientHeight"))
-            iClientWidth = CInt(GetDocumentAttribute(htmlDoc3, "clientWidth"))
+            iPageHeight = CInt(GetDocumentAttribute(htmlDoc, "scrollHeight"))
+            iPageWidth = CInt(GetDocumentAttribute(htmlDoc, "scrollWidth"))
+            iClientHeight = CInt(GetDocumentAttribute(htmlDoc, "clientHeight"))
+            iClientWidth = CInt(GetDocumentAttribute(htmlDoc, "clientWidth"))
 
             iLeft = 0
             iTop = 0
@@ -568,7 +567,7 @@ Public Class process
             ' captured. The loop also scrolls the page down as it counts.
             While iPageHeight > (iSingleScreenY * iClientHeight)
                 ' move down by a single screen's worth
-                SetDocumentAttribute(htmlDoc3, "scrollTop", (((iClientHeight - 5) * iSingleScreenY)))
+                SetDocumentAttribute(htmlDoc, "scrollTop", (((iClientHeight - 5) * iSingleScreenY)))
                 iSingleScreenY += 1
             End While
             ' decrement counter as we looped once too many
@@ -577,8 +576,8 @@ Public Class process
             iSingleScreenX = 0
             While iPageWidth > (iSingleScreenX * iClientWidth)
                 ' add left margin for each position
-                SetDocumentAttribute(htmlDoc3, "scrollLeft", ((iClientWidth - 4) * iSingleScreenX))
-                iFullScreenX = CInt(GetDocumentAttribute(htmlDoc3, "scrollLeft"))
+                SetDocumentAttribute(htmlDoc, "scrollLeft", ((iClientWidth - 4) * iSingleScreenX))
+                iFullScreenX = CInt(GetDocumentAttribute(htmlDoc, "scrollLeft"))
 
                 ' Tiles are taken from the bottom screen up to the top, so the page ends scrolled
                 ' back to the top of each column.
@@ -589,11 +588,11 @@ Public Class process
                     Dim grfScreen As Graphics = Graphics.FromImage(bmp)
                     Dim hdcScreen As IntPtr = grfScreen.GetHdc()
 
-                    SetDocumentAttribute(htmlDoc3, "scrollTop", (((iClientHeight - 5) * iCurrentScreenY)))
+                    SetDocumentAttribute(htmlDoc, "scrollTop", (((iClientHeight - 5) * iCurrentScreenY)))
                     ' The tile is placed at the scrollTop the document reports, not the one
                     ' requested. The browser clamps scrollTop at the page end, so the last tile
                     ' lands flush with the bottom and its overlap is simply overdrawn.
-                    iFullScreenY = CInt(GetDocumentAttribute(htmlDoc3, "scrollTop"))
+                    iFullScreenY = CInt(GetDocumentAttribute(htmlDoc, "scrollTop"))
 
                     ' Flag 0 renders the whole window, including its non-client area, into the
                     ' tile bitmap. ptrChild must by now be the Internet Explorer_Server window
