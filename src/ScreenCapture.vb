@@ -93,7 +93,7 @@ Public Class ScreenCapture
 
     '--create title------------------
     Dim Caption As New System.Text.StringBuilder(256)
-            GetWindowText(handle, Caption, CType(Caption.Capacity, Integer))
+            GetWindowText(handle, Caption, Caption.Capacity)
     If Caption.ToString = "DorteLix" Then
 
             Dim parent01 As Short = 1

@@ -138,8 +138,8 @@ Public Class process
                 ' Image.FromFile keeps the file locked until disposal. Width and height are read,
                 ' then the image is disposed before the file is opened for upload.
                 oTempImage = Image.FromFile(_sManualFilename)
-                iWidth = CInt(oTempImage.Width)
-                iHeight = CInt(oTempImage.Height)
+                iWidth = oTempImage.Width
+                iHeight = oTempImage.Height
                 oTempImage.Dispose()
 
                 Dim oTempFileInfo As New FileInfo(_sManualFilename)
@@ -157,12 +157,12 @@ Public Class process
                     sShortFilename = JustFilename(_sManualFilename)
 
                     If m_MyForm.InvokeRequired = True Then
-                        Dim aryPathUpdate() As String = {sShortFilename.ToString}
+                        Dim aryPathUpdate() As String = {sShortFilename}
                         m_MyForm.Invoke(m_FullPathUpdateDelegate, CType(aryPathUpdate, Object()))
                     End If
 
                     If m_MyForm.InvokeRequired = True Then
-                        Dim aryDisplayImage() As String = {_sManualFilename.ToString, iWidth.ToString, iHeight.ToString}
+                        Dim aryDisplayImage() As String = {_sManualFilename, iWidth.ToString, iHeight.ToString}
                         m_MyForm.Invoke(m_DisplayCapturedImageDelegate, CType(aryDisplayImage, Object()))
                     End If
                 Else
@@ -206,7 +206,7 @@ Public Class process
                 ' GetTempFileName creates an empty .tmp file. It is deleted and only its name is
                 ' kept, with the extension changed to .jpg. The .jpg is written later, when the
                 ' captured image is processed and saved.
-                sTempFile = System.IO.Path.GetTempFileName.ToString()
+                sTempFile = System.IO.Path.GetTempFileName()
                 File.Delete(sTempFile)
                 sTempFile = sTempFile.Replace(".tmp", ".jpg")
                 updateLogText("(004a) Acquired temp file name")
@@ -334,7 +334,7 @@ Public Class process
                             ' that differ only beyond that still match. An exception reading
                             ' Document.Title ends the search with bro still Nothing, which sends
                             ' the window down the non-IE capture path.
-                            If CStr(Mid(oBrowser.Document.Title, 1, 95)) = CStr(Mid(sTitleMatch, 1, 95)) Then
+                            If Mid(oBrowser.Document.Title, 1, 95) = Mid(sTitleMatch, 1, 95) Then
                                 updateLogText("(012) Found a Sub-Level Match")
                                 bro = CType(oBrowser, SHDocVw.WebBrowser)
                                 updateLogText("(013) BO Created")
@@ -368,8 +368,8 @@ Public Class process
                 End If
                 ' Dimensions are read before the image is disposed, because they are needed for
                 ' the display call after upload.
-                iWidth = CInt(oImage.Width)
-                iHeight = CInt(oImage.Height)
+                iWidth = oImage.Width
+                iHeight = oImage.Height
 
                 oImage.Dispose()
 
@@ -410,7 +410,7 @@ Public Class process
                 sShortFilename = JustFilename(sTempFile)
 
                 If m_MyForm.InvokeRequired = True Then
-                    Dim aryPathUpdate() As String = {sShortFilename.ToString}
+                    Dim aryPathUpdate() As String = {sShortFilename}
                     m_MyForm.Invoke(m_FullPathUpdateDelegate, CType(aryPathUpdate, Object()))
                 End If
 
@@ -419,7 +419,7 @@ Public Class process
                 updateLogText("(025) Full Path to Uploaded File: " & sServerLocation)
 
                 If m_MyForm.InvokeRequired = True Then
-                    Dim aryDisplayImage() As String = {sTempFile.ToString, iWidth.ToString, iHeight.ToString}
+                    Dim aryDisplayImage() As String = {sTempFile, iWidth.ToString, iHeight.ToString}
                     m_MyForm.Invoke(m_DisplayCapturedImageDelegate, CType(aryDisplayImage, Object()))
                 End If
             Else
@@ -630,7 +630,7 @@ Public Class process
             grfCombined = Nothing
 
             Dim objWatermark As New watermark
-            If objWatermark.ProcessImage(CType(bmpCombined, Bitmap), sTempPathAndFilename) = True Then
+            If objWatermark.ProcessImage(bmpCombined, sTempPathAndFilename) = True Then
             Else
 
             End If
@@ -746,7 +746,7 @@ Public Class process
         Dim aryTemp As String()
         ' Returns the text after the last backslash or directory separator, or the whole string
         ' when there is none.
-        aryTemp = sThisFullPath.Split(CType("\", Char), Path.DirectorySeparatorChar)
+        aryTemp = sThisFullPath.Split("\"c, Path.DirectorySeparatorChar)
         JustFilename = aryTemp(UBound(aryTemp))
     End Function
 
