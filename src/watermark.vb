@@ -80,10 +80,10 @@ Public Class watermark
             bmPhoto.SetResolution(96, 96)  'the default and most popular
             ' Picks the first encoder whose MIME type is JPEG; if none matches, iImageCodecInfo
             ' stays Nothing.
-            Dim innumerableImageCodecs As Imaging.ImageCodecInfo() = System.Drawing.Imaging.ImageCodecInfo.GetImageEncoders()
+            Dim aImageCodecs As Imaging.ImageCodecInfo() = System.Drawing.Imaging.ImageCodecInfo.GetImageEncoders()
             Dim iImageCodecInfo As ImageCodecInfo = Nothing
             Dim iImageCodec As ImageCodecInfo
-            For Each iImageCodec In innumerableImageCodecs
+            For Each iImageCodec In aImageCodecs
                 If iImageCodec.MimeType = "image/jpeg" Then
                     iImageCodecInfo = iImageCodec
                     Exit For
@@ -116,7 +116,7 @@ Public Class watermark
             objFont = Nothing
             bmPhoto = Nothing
             grPhoto = Nothing
-            innumerableImageCodecs = Nothing
+            aImageCodecs = Nothing
             iImageCodec = Nothing
 
 
