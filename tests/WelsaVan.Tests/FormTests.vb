@@ -3,7 +3,7 @@ Imports System.Reflection
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' The jobs of the window itself: start, settings, clipboard, tray and Web tab.
+''' What the window itself does: start, settings, clipboard, tray and Web tab.
 ''' </summary>
 Public Class FormTests
 
