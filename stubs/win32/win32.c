@@ -79,6 +79,15 @@ static Window *children(Window w, unsigned *n, Window *parent)
 	return list;
 }
 
+static Window parent_of(Window w)
+{
+	unsigned n;
+	Window parent = 0, *list = children(w, &n, &parent);
+	if (list)
+		XFree(list);
+	return parent;
+}
+
 static Window first_child(Window w)
 {
 	unsigned n;
@@ -155,7 +164,7 @@ void *GetForegroundWindow(void)
 	Display *d = enter();
 	Window focus = 0, root, parent = 0;
 	int revert, rx, ry, wx, wy;
-	unsigned n, mods;
+	unsigned mods;
 	if (d) {
 		root = DefaultRootWindow(d);
 		XGetInputFocus(d, &focus, &revert);
@@ -164,9 +173,7 @@ void *GetForegroundWindow(void)
 			XQueryPointer(d, root, &parent, &focus, &rx, &ry, &wx, &wy, &mods);
 		}
 		while (focus) {
-			Window *list = children(focus, &n, &parent);
-			if (list)
-				XFree(list);
+			parent = parent_of(focus);
 			if (!parent || parent == root)
 				break;
 			focus = parent;
@@ -218,14 +225,13 @@ BOOL GetWindowRect(void *hwnd, RECT *rect)
 /* GW_CHILD: the first child; GW_HWNDNEXT: the sibling after the window, in the same order. */
 void *GetWindow(void *hwnd, int cmd)
 {
-	Window found = 0, parent = 0, *list;
-	unsigned n, i;
+	Window found = 0, parent, *list;
+	unsigned n = 0, i;
 	if (enter()) {
 		if (cmd == GW_CHILD)
 			found = first_child((Window)hwnd);
 		else if (cmd == GW_HWNDNEXT) {
-			if ((list = children((Window)hwnd, &n, &parent)))
-				XFree(list);
+			parent = parent_of((Window)hwnd);
 			list = parent ? children(parent, &n, NULL) : NULL;
 			for (i = 0; i + 1 < n; i++)
 				if (list[i] == (Window)hwnd)
@@ -496,7 +502,7 @@ int RegisterHotKey(void *hwnd, int id, int modifiers, int vk)
 	unsigned mods = (modifiers & MOD_ALT ? Mod1Mask : 0) | (modifiers & MOD_CONTROL ? ControlMask : 0)
 		| (modifiers & MOD_SHIFT ? ShiftMask : 0) | (modifiers & MOD_WIN ? Mod4Mask : 0);
 	KeyCode code;
-	int i, ok;
+	int i;
 	if (!enter() || sym == NoSymbol || !(code = XKeysymToKeycode(dpy, sym)) || key_count == 64)
 		return leave(0);
 	/* As on Windows, keys that are already registered fail, even by the same window and id. */
@@ -506,15 +512,13 @@ int RegisterHotKey(void *hwnd, int id, int modifiers, int vk)
 	XSelectInput(dpy, (Window)hwnd, StructureNotifyMask);
 	for (i = 0; i < 4; i++)
 		XGrabKey(dpy, code, mods | ignored[i], DefaultRootWindow(dpy), True, GrabModeAsync, GrabModeAsync);
+	keys[key_count++] = (HotKey){ (Window)hwnd, id, code, mods, ((long)vk << 16) | (modifiers & 0xf) };
 	XSync(dpy, False);
-	if ((ok = !failed)) {
-		keys[key_count++] = (HotKey){ (Window)hwnd, id, code, mods, ((long)vk << 16) | (modifiers & 0xf) };
-		if (!listener)
-			pthread_create(&listener, NULL, listen_keys, NULL);
-	} else
-		for (i = 0; i < 4; i++)
-			XUngrabKey(dpy, code, mods | ignored[i], DefaultRootWindow(dpy));
-	return leave(ok);
+	if (failed)
+		drop_hotkey(key_count - 1);
+	else if (!listener)
+		pthread_create(&listener, NULL, listen_keys, NULL);
+	return leave(1);
 }
 
 int UnregisterHotKey(void *hwnd, int id)
